@@ -149,7 +149,7 @@ Public Class BookImp
 
     Public ReadOnly Property ImportFileMask() As String Implements SAFPluginNET.ISAFImportExportNET.ImportFileMask
         Get
-            ImportFileMask = SStr(safStrings.str_ImpBookingsOMask, "", "")
+            ImportFileMask = SStr(safStrings.strFileMask, "", "")
         End Get
     End Property
     '
