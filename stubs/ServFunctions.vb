@@ -1,5 +1,5 @@
 ' Stands in for the host application's library Mellaria.SAF.ServFunctions: its shared service
-' functions.
+' functions, reading the stand-in's SQLite database.
 Imports System.Globalization
 Imports Mellaria.SAF.SAFTypeLibNET
 Imports Mellaria.SAF.SAFParamsTypeLib
@@ -26,12 +26,18 @@ Namespace Mellaria.SAF.ServFunctions
             Return Convert.ToString(Value, CultureInfo.InvariantCulture)
         End Function
 
+        ''' <summary>The code of the base currency in force on the date: the one whose BaseFrom is the
+        ''' latest not after it.</summary>
         Public Function BaseCurrencyCode(ByVal SAFConnect As ISAFConnect, ByVal OnDate As Date) As String
-            Throw New NotImplementedException()
+            Return CStr(DirectCast(SAFConnect, SAFConnection).QueryValue(
+                "SELECT Code FROM GRCurrency WHERE BaseFrom <= @p0 ORDER BY BaseFrom DESC LIMIT 1", OnDate))
         End Function
 
+        ''' <summary>The employee linked to the connection's user, 0 when there is none.</summary>
         Public Function GetEmployeeID(ByVal SAFConnect As ISAFConnect) As Integer
-            Throw New NotImplementedException()
+            Dim v As Object = DirectCast(SAFConnect, SAFConnection).QueryValue(
+                "SELECT IDEREmployee FROM SAFUser WHERE ID = @p0", SAFConnect.UserID)
+            Return If(v Is Nothing OrElse IsDBNull(v), 0, CInt(v))
         End Function
 
     End Module
