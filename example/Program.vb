@@ -22,6 +22,11 @@ Module Program
                     Dim handler As ISAFImportExportNET = plugin.CreatePlugin("BookImp", SAFLanguageEnum.safLng_UK)
                     handler.Callback = New ConsoleCallback
                     handler.ImportData(connect, args(2))
+                Case "export"
+                    Dim booking As ISAFObject = connect.Parent.InitObject("BPBooking", "", "ID = " & CLng(args(2)))
+                    Dim handler As ISAFImportExportNET = plugin.CreatePlugin("BookExp", SAFLanguageEnum.safLng_UK)
+                    handler.Callback = New ConsoleCallback
+                    handler.ExportData(booking, args(2), args(3))
             End Select
         End Using
         Return 0

@@ -239,6 +239,8 @@ Public Class BookExp
 
         ' False overwrites any existing file. Encoding.Default is the system ANSI code page.
         ObjFile = New System.IO.StreamWriter(FileName, False, System.Text.Encoding.Default)
+        ' The import splits a file on CRLF, so every line ends in CRLF on any system.
+        ObjFile.NewLine = vbCrLf
 
         IsOpen = True
 
