@@ -33,9 +33,11 @@ Namespace Mellaria.SAF.SAFTypeLibNET
             Return cmd
         End Function
 
+        ''' <summary>The first value of the query's first row; Nothing where there is no row or the value is NULL.</summary>
         Friend Function QueryValue(ByVal SQL As String, ParamArray Values() As Object) As Object
             Using cmd As SqliteCommand = Command(SQL, Values)
-                Return cmd.ExecuteScalar()
+                Dim v As Object = cmd.ExecuteScalar()
+                Return If(IsDBNull(v), Nothing, v)
             End Using
         End Function
 
@@ -55,7 +57,7 @@ Namespace Mellaria.SAF.SAFTypeLibNET
                                       ByVal DefaultValue As Object, ByVal Reload As Boolean) As Object Implements ISAFConnect.GetUserOption
             Dim v As Object = QueryValue("SELECT Value FROM SAFUserOption WHERE IDSAFUser = @p0 AND ObjectName = @p1 AND OptionName = @p2",
                                          UserID, ObjectName, OptionName)
-            Return If(v Is Nothing OrElse IsDBNull(v), DefaultValue, v)
+            Return If(v, DefaultValue)
         End Function
 
         Public Sub ExecuteSQL(ByVal SQL As String, ByVal Mode As SQLExecuteEnum) Implements ISAFConnect.ExecuteSQL
@@ -69,7 +71,7 @@ Namespace Mellaria.SAF.SAFTypeLibNET
                                  ByVal DefaultValue As Integer, ByVal Mask As Integer) As Integer Implements ISAFConnect.GetAudit
             Dim v As Object = QueryValue("SELECT Flags FROM SAFAudit WHERE IDSAFUser = @p0 AND AuditType = @p1 AND ObjectName = @p2",
                                          UserID, AuditType, ObjectName)
-            Return If(v Is Nothing OrElse IsDBNull(v), DefaultValue, CInt(v) And Mask)
+            Return If(v Is Nothing, DefaultValue, CInt(v) And Mask)
         End Function
 
         Public Sub WriteLog(ByVal Action As LogActionEnum, ByVal ObjectName As String, ByVal ObjectID As Object,

@@ -35,9 +35,8 @@ Namespace Mellaria.SAF.ServFunctions
 
         ''' <summary>The employee linked to the connection's user, 0 when there is none.</summary>
         Public Function GetEmployeeID(ByVal SAFConnect As ISAFConnect) As Integer
-            Dim v As Object = DirectCast(SAFConnect, SAFConnection).QueryValue(
-                "SELECT IDEREmployee FROM SAFUser WHERE ID = @p0", SAFConnect.UserID)
-            Return If(v Is Nothing OrElse IsDBNull(v), 0, CInt(v))
+            Return CInt(DirectCast(SAFConnect, SAFConnection).QueryValue(
+                "SELECT IDEREmployee FROM SAFUser WHERE ID = @p0", SAFConnect.UserID))
         End Function
 
     End Module
