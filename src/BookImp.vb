@@ -630,6 +630,8 @@ ProcExit:
         mArticle = ""
         '38
         mQuantity = Nothing
+        mD_Company = ""
+        mC_Company = ""
         ' Until a Resume Next point, errors jump to ErrHandler. There, a type mismatch (error 13)
         ' on the first line gives "IgnoreRow", and any other error gives "IncorrectBooking". In
         ' the old format, this means a bad date or a missing column 0–3 rejects the row. After the

@@ -33,10 +33,10 @@ Public Class ImportTests
     <Fact>
     Public Sub AFirstFieldThatIsADateReadsColumnsByPosition()
         Using host As New TestHost
-            Import(host, host.WriteFile("old.txt", "2026-02-01;O1;EUR;""Old"";5;5;5;1;A1;;;1000;2000"), New RecordingCallback)
+            Import(host, host.WriteFile("old.txt", "2026-02-01;O1;EUR;""Old"";5;5;5;1;A1;C1;;1000;2000", "2026-02-01;O1;EUR;""Old"";3;3;3;1"), New RecordingCallback)
 
             Assert.Equal({"O1|02/01/2026 00:00:00|Old|1"}, host.Rows("SELECT SourceDocNo, DocDate, Description, IDGRCurrency FROM BDBookingO"))
-            Assert.Equal({"5|21|11|12"}, host.Rows("SELECT Amount, IDGRArticle, IDD_Account, IDC_Account FROM BDBookingORow"))
+            Assert.Equal({"5|21|11|12|31", "3||||"}, host.Rows("SELECT Amount, IDGRArticle, IDD_Account, IDC_Account, IDD_GRCompany FROM BDBookingORow ORDER BY ID"))
         End Using
     End Sub
 
