@@ -24,7 +24,7 @@ Public Class BookImp
     ''' <summary>
     ''' This is the key of the open document: doc date, deal date, source doc no, currency and
     ''' description joined together. Adjacent rows with the same key go into one document; rows with
-    ''' the same key that are not adjacent start separate documents. ImportData does not reset it.
+    ''' the same key that are not adjacent start separate documents. ImportData resets it.
     ''' </summary>
     Private mLastDocStr As String
     '
@@ -225,8 +225,8 @@ Public Class BookImp
         Dim strbuffer2 As String
         ' Holds one entry per failed row: the message padded with spaces to column 40, then the
         ' doc no and date. A 12-character message gets 28 spaces; one of 40 characters or more
-        ' gets a single space. A row that CheckRowData marks "IncorrectBooking" sets g_Error but
-        ' adds no entry here.
+        ' gets a single space. A row that CheckRowData marks "IncorrectBooking" adds the data
+        ' error message with the row's text.
         Dim ErrLines As String
         '
 
@@ -295,6 +295,8 @@ Public Class BookImp
         End If
         '30
         g_LogOnly = True
+        g_Error = False
+        mLastDocStr = ""
         '31
         mFieldRow = Split(Trim(sectionStrings(0)), ";")
         '
@@ -355,6 +357,7 @@ Public Class BookImp
             If strBuffer = "IncorrectBooking" Then
                 '55
                 g_Error = True
+                ErrLines = If(Trim(ErrLines) = "", "", ErrLines + vbCrLf) + SStr(safStrings.str_ErrDataError) + mFileRow
                 '56
             ElseIf strBuffer = "IgnoreRow" Then
                 '57
@@ -543,6 +546,7 @@ ErrHandler:
         End If
 ' The unknown-format exit and the cancel exit come here and skip the error-file output.
 ProcExit:
+        ImportData = retVal
         ' Clears the error so that a description handled here does not stay in Err after the call
         ' returns.
         Err.Clear()

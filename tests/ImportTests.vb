@@ -60,6 +60,28 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub AnOldFormatRowThatDoesNotParseIsLoggedAndNothingIsWritten()
+        Using host As New TestHost
+            Import(host, host.WriteFile("old.txt", "2026-02-01;O1;EUR;""Old"";5;5;5;1", "2026-02-30;O2;EUR;""Bad"";3;3;3;1"), Nothing)
+
+            Assert.Empty(host.Rows("SELECT ID FROM BDBookingO"))
+            Assert.Contains("Data import error: 2026-02-30;O2;EUR;""Bad"";3;3;3;1", IO.File.ReadAllText(Path.Combine(host.Folder, "old.err")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASecondImportOnTheSameHandlerSavesAfterAFailedOne()
+        Using host As New TestHost
+            Dim handler As ISAFImportExportNET = CType(New DefaultPlugin, ISAFPluginNET).CreatePlugin("BookImp")
+            handler.ImportData(host.Connect, host.WriteFile("bad.txt", Header, "2026-01-15;D1;EUR;""Paper"";10;10;10;1;A1;9999;2000;"))
+            handler.ImportData(host.Connect, host.WriteFile("good.txt", Header, "2026-01-15;D1;EUR;""Paper"";10;10;10;1;A1;1000;2000;"))
+
+            Assert.Equal({"1|D1"}, host.Rows("SELECT ID, SourceDocNo FROM BDBookingO"))
+            Assert.Equal({"1"}, host.Rows("SELECT IDBDBookingO FROM BDBookingORow"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AMissingDocumentTypeStopsBeforeAnyRow()
         Using host As New TestHost(WithDocType:=False)
             Dim callback As New RecordingCallback
