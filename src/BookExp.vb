@@ -96,6 +96,7 @@ Public Class BookExp
         Messages = ""
         LOCSTR = ""
         ObjFile = Nothing
+        LOCCHECK = SStr(UIStrings.safStrings.str_ExportFailed)
 
         On Error GoTo errh
         IsOpen = False
@@ -222,7 +223,8 @@ Public Class BookExp
         End If
 
         ' From here on a failing statement is skipped instead of jumping to errh, so errh only
-        ' covers the steps above, up to the query and the progress setup.
+        ' covers the steps above, up to the query and the progress setup. A file that cannot be
+        ' opened or closed is reported through Messages.
         On Error Resume Next
         If System.IO.File.Exists(FileName) Then
             If mCallback.MsgBox(123, SStr(UIStrings.safStrings.str_OverwriteFile), vbQuestion + SAFMsgBoxStyle.ssmbYesNo) = SAFMsgBoxResult.ssmrNo Then
@@ -239,6 +241,7 @@ Public Class BookExp
 
         ' False overwrites any existing file. Encoding.Default is the system ANSI code page.
         ObjFile = New System.IO.StreamWriter(FileName, False, System.Text.Encoding.Default)
+        If ObjFile Is Nothing Then Messages = Err.Description
         ' The import splits a file on CRLF, so every line ends in CRLF on any system.
         ObjFile.NewLine = vbCrLf
 
@@ -252,10 +255,10 @@ Public Class BookExp
 
             ' A DealDate equal to 12/30/1899, the zero value of a VB date, is treated as missing.
             ' Only the first row is checked, and it is checked before the header is written, so
-            ' leaving here keeps an empty file.
+            ' leaving here keeps an empty file and shows no success message.
             If CDate(.Field("DealDate")) = #12/30/1899# Then
                 mCallback.MsgBox(1, SStr(UIStrings.safStrings.str_ErrDateMissing), vbExclamation + SAFMsgBoxStyle.ssmbOKOnly)
-                GoTo CloseTheFile
+                GoTo [Continue]
             End If
 
             ' The header and the data loop both enumerate .Fields in the same order, so each name
@@ -287,6 +290,7 @@ CloseTheFile:
         If Not ObjFile Is Nothing Then
             ObjFile.Close()
         End If
+        If Err.Number <> 0 Then Messages = Err.Description
 
         IsOpen = False
 

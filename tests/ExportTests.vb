@@ -72,6 +72,33 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ASelectionThatIsNoNumberIsReportedAndLogged()
+        Using host As New TestHost
+            Dim callback As New RecordingCallback
+            Dim file As String = Path.Combine(host.Folder, "out.txt")
+            Dim handler As ISAFImportExportNET = CType(New DefaultPlugin, ISAFPluginNET).CreatePlugin("BookExp")
+            handler.Callback = callback
+
+            handler.ExportData(host.Connect.Parent.InitObject("BPBooking"), "one", file)
+
+            Assert.StartsWith("Export failed" & vbCrLf, callback.Prompts.Single())
+            Assert.Contains("Export failed", IO.File.ReadAllText(file & ".err"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ATargetThatCannotBeOpenedIsLogged()
+        Using host As New TestHost
+            host.Exec(Columns & "(1, '2026-01-15 00:00:00', 'D1', 1, 'Paper', 10, 10, 10, 1, 21, 11, 12)")
+            Directory.CreateDirectory(Path.Combine(host.Folder, "out.txt"))
+
+            Export(host, Nothing)
+
+            Assert.Contains("****** Errors", IO.File.ReadAllText(Path.Combine(host.Folder, "out.txt.err")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnExportedFileImportsBack()
         Using host As New TestHost
             host.Exec(Columns & "(1, '2026-01-15 00:00:00', 'D1', 1, 'Paper', 10.5, 10.5, 10, 1, 21, 11, 12)," &
