@@ -8,13 +8,14 @@ Public Class ExportTests
 
     Private Const Columns As String = "INSERT INTO BPBookingRow (IDBPBooking, DealDate, SourceDocNo, IDGRCurrency, Description, Amount, AmountBase, AmountRef, Quantity, IDGRArticle, IDD_Account, IDC_Account) VALUES "
 
-    ''' <summary>Exports booking 1, in the given currency mode, to out.txt; gives the file's lines, or Nothing where there is none.</summary>
-    Private Shared Function Export(ByVal Host As TestHost, ByVal Callback As RecordingCallback, Optional ByVal CurrencyMode As String = "B") As String()
+    ''' <summary>Exports booking 1, in the given currency mode and with the given selection, to out.txt; gives the file's lines, or Nothing where there is none.</summary>
+    Private Shared Function Export(ByVal Host As TestHost, ByVal Callback As RecordingCallback, Optional ByVal CurrencyMode As String = "B",
+                                   Optional ByVal Selection As Object = 1) As String()
         Host.Exec("INSERT INTO BPBooking VALUES (1, '" & CurrencyMode & "')")
         Dim file As String = Path.Combine(Host.Folder, "out.txt")
         Dim handler As ISAFImportExportNET = CType(New DefaultPlugin, ISAFPluginNET).CreatePlugin("BookExp")
         handler.Callback = Callback
-        handler.ExportData(Host.Connect.Parent.InitObject("BPBooking", "", "ID = 1"), 1, file)
+        handler.ExportData(Host.Connect.Parent.InitObject("BPBooking", "", "ID = 1"), Selection, file)
         If Not IO.File.Exists(file) Then Return Nothing
         Return Split(IO.File.ReadAllText(file), vbCrLf)
     End Function
@@ -75,14 +76,11 @@ Public Class ExportTests
     Public Sub ASelectionThatIsNoNumberIsReportedAndLogged()
         Using host As New TestHost
             Dim callback As New RecordingCallback
-            Dim file As String = Path.Combine(host.Folder, "out.txt")
-            Dim handler As ISAFImportExportNET = CType(New DefaultPlugin, ISAFPluginNET).CreatePlugin("BookExp")
-            handler.Callback = callback
 
-            handler.ExportData(host.Connect.Parent.InitObject("BPBooking"), "one", file)
+            Export(host, callback, Selection:="one")
 
             Assert.StartsWith("Export failed" & vbCrLf, callback.Prompts.Single())
-            Assert.Contains("Export failed", IO.File.ReadAllText(file & ".err"))
+            Assert.Contains("Export failed", IO.File.ReadAllText(Path.Combine(host.Folder, "out.txt.err")))
         End Using
     End Sub
 
