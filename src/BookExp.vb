@@ -27,7 +27,7 @@ Public Class BookExp
     Private Sub Class_Initialize_Renamed()
         mProperties = CreateParams
 
-        ParamsValue(mProperties, "FileMask") = SStr(1, "", "")
+        ParamsValue(mProperties, "FileMask") = SStr(UIStrings.safStrings.strFileMask, "", "")
         ParamsValue(mProperties, "NeedLicense") = SafServerAttributeEnum.NoLicense + SafServerAttributeEnum.LinkConnection
     End Sub
     Public Sub New()
@@ -215,10 +215,10 @@ Public Class BookExp
 
         If Not mCallback Is Nothing Then
 
-            mCallback.Notify(123, 3, "", 1)
+            mCallback.Notify(123, enuSAFNotifies.sSAFMove, "", 1)
 
-            mCallback.Notify(123, 2, "", LOCOBJ.Count + 1)
-            mCallback.Notify(123, 3, "", 1)
+            mCallback.Notify(123, enuSAFNotifies.sSAFInit, "", LOCOBJ.Count + 1)
+            mCallback.Notify(123, enuSAFNotifies.sSAFMove, "", 1)
 
         End If
 
@@ -306,8 +306,8 @@ CloseTheFile:
             ObjFile.WriteLine("****** Errors " & Today & " " & TimeOfDay & " ******" & vbCrLf & Messages)
             ObjFile.Close()
             If Not mCallback Is Nothing Then
-                mCallback.Notify(124, 1, " ")
-                mCallback.Notify(124, 0, "")
+                mCallback.Notify(124, enuSAFNotifies.sSAFText, " ")
+                mCallback.Notify(124, enuSAFNotifies.sSAFShowHTML, "")
                 Dim objfrm As New SAFCompNET.frmImpMessagesBase
                 objfrm.Messages = Messages
                 objfrm.ShowDialog()
@@ -336,7 +336,7 @@ errh:
             ObjFile.WriteLine("****** Errors " & Today & " " & TimeOfDay & " ******" & vbCrLf & LOCCHECK & vbCrLf & LOCERR)
             ObjFile.Close()
             If Not mCallback Is Nothing Then
-                mCallback.Notify(124, 1, " ")
+                mCallback.Notify(124, enuSAFNotifies.sSAFText, " ")
                 mCallback.MsgBox(124, LOCCHECK & vbCrLf & LOCERR, SAFMsgBoxStyle.ssmbOKOnly + SAFMsgBoxStyle.ssmbExclamation)
             End If
         End If

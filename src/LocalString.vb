@@ -32,10 +32,9 @@ Public gSAFLanguage As SAFTypeLibNET.SAFLanguageEnum
 Private strArray(,) As String
 
 Public Sub LoadSAFStrings()
-' Rows 0 to 24 cover every safStrings value through str_Last, so an id added after
-' str_ErrDateMissing needs a larger first bound. Only columns 3 to 5 (English, Estonian, Russian)
-' are filled.
-ReDim strArray(24, 5)
+' One row for every safStrings value through str_Last. Only columns 3 to 5 (English, Estonian,
+' Russian) are filled.
+ReDim strArray(safStrings.str_Last, 5)
 
 Map_Str(safStrings.strFileMask, "Bookings file (*%s.txt)|*%s.txt;*.*", "Kirjendite fail (*%s.txt)|*%s.txt;*.*")
 Map_Str(safStrings.str_ImpMessages, "Import messages", "Impordi tulemused")
