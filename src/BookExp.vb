@@ -71,16 +71,12 @@ Public Class BookExp
         Dim LOCCHECK As String
 
         Dim IsOpen As Boolean
-        Dim IsHeaderWritten As Boolean
 
         Dim LOCFLD As ISAFField
 
         Dim LOCSTR As String
-        Dim LOCPERC As Double
 
         Dim Messages As String
-
-        Dim iCount As Integer
 
         Dim ObjFile As System.IO.StreamWriter
 
@@ -205,10 +201,7 @@ Public Class BookExp
         , _
         , SAFRecordSetType.dbotStatic)
         ' An empty result shows a message and skips writing, so no file is created or overwritten.
-        If LOCOBJ.Count <> 0 Then
-            LOCPERC = 100 / (LOCOBJ.Count + 1)
-            iCount = 1 + 1
-        Else
+        If LOCOBJ.Count = 0 Then
             mCallback.MsgBox(123, SStr(UIStrings.safStrings.str_DontExist), SAFMsgBoxStyle.ssmbExclamation + SAFMsgBoxStyle.ssmbOKOnly)
             GoTo [Continue]
         End If
@@ -246,8 +239,6 @@ Public Class BookExp
         ObjFile.NewLine = vbCrLf
 
         IsOpen = True
-
-        IsHeaderWritten = True
 
         With LOCOBJ
 
