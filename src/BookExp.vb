@@ -24,7 +24,7 @@ Public Class BookExp
     ''' </summary>
     Const QMarks = """"
 
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         mProperties = CreateParams
 
         ParamsValue(mProperties, "FileMask") = SStr(UIStrings.safStrings.strFileMask, "", "")
@@ -32,16 +32,16 @@ Public Class BookExp
     End Sub
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
 
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
 
         mProperties = Nothing
 
     End Sub
     Protected Overrides Sub Finalize()
-        Class_Terminate_Renamed()
+        Class_Terminate()
         MyBase.Finalize()
     End Sub
 

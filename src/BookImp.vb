@@ -165,7 +165,7 @@ Public Class BookImp
 #End Region
     '
     '
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         ' Creates the params and all the case-insensitive code caches once for the lifetime of the
         ' instance.
         mProperties = CreateParams()
@@ -195,10 +195,10 @@ Public Class BookImp
 
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
 
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
         mProperties = Nothing
     End Sub
     '
@@ -1805,24 +1805,24 @@ ErrSave:
     End Function
 
     ' *****************************************************
-    Private Function check(ByVal str_Renamed As String) As String
+    Private Function check(ByVal Value As String) As String
         ' *****************************************************
         Dim strBuffer As String
         ' Removes one pair of enclosing double quotes: "ABC" (5 characters) → Left gives 4
         ' characters, "ABC, then Right gives 3, ABC. A lone "" gives an empty string. Quotes
         ' inside the value are left as they are. The row is split on ";" before this runs, so a
         ' quoted semicolon still splits a field.
-        strBuffer = str_Renamed
+        strBuffer = Value
         If strBuffer Like """*""" Then _
             strBuffer = Right(Left(strBuffer, Len(strBuffer) - 1), Len(strBuffer) - 2)
         check = strBuffer
     End Function
     ' *****************************************************
-    Private Function ChangeLikeString(ByVal str_Renamed As String) As String
+    Private Function ChangeLikeString(ByVal Value As String) As String
         '
         ' *****************************************************
         ' * Cambia la stringa per fare un like escludendo i puntini
-        ChangeLikeString = Replace(str_Renamed, "[", "[[]")
+        ChangeLikeString = Replace(Value, "[", "[[]")
         ' "[" must be escaped before the other characters; otherwise the brackets added for *, ?
         ' and # would be escaped again. For example, a*b becomes a[*]b.
         ChangeLikeString = Replace(ChangeLikeString, "*", "[*]")

@@ -4,13 +4,13 @@ Imports Mellaria.SAF.SAFTypeLibNET
 
 Public Class DefaultPlugin
     Implements ISAFPluginNET
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         ' Fills the shared message table so handlers created later can read their text.
         Call LoadSAFStrings()
     End Sub
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
     Private Function ISAFPluginNET_CreatePlugin(ByVal Name As String, Optional ByVal Language As SAFLanguageEnum = SAFLanguageEnum.safLngDefault) As ISAFImportExportNET Implements ISAFPluginNET.CreatePlugin
         ' The language is stored module-wide, so it changes the messages of every handler already
