@@ -221,8 +221,8 @@ Public Class BookImp
         Dim strBuffer As String
         ' This is the text written to the error file and shown in the message box. The normal path
         ' clears it just before ErrHandler, so that block then reports only Err.Description.
-        Dim strbuffer1 As String
-        Dim strbuffer2 As String
+        Dim ErrText As String
+        Dim FileText As String
         ' Holds one entry per failed row: the message padded with spaces to column 40, then the
         ' doc no and date. A 12-character message gets 28 spaces; one of 40 characters or more
         ' gets a single space. A row that CheckRowData marks "IncorrectBooking" adds the data
@@ -230,9 +230,8 @@ Public Class BookImp
         Dim ErrLines As String
         '
 
-        strbuffer1 = ""
+        ErrText = ""
         ErrLines = ""
-        strbuffer2 = SStr(safStrings.str_ImpMessages)
         '
         '2
         If Not mCallback Is Nothing Then
@@ -253,11 +252,11 @@ Public Class BookImp
         '9
         infile = New System.IO.StreamReader(FileName, System.Text.Encoding.Default, True)
         '10
-        strbuffer2 = infile.ReadToEnd
+        FileText = infile.ReadToEnd
         '11
         infile.Close()
         '12
-        sectionStrings = Split(strbuffer2, vbCrLf)
+        sectionStrings = Split(FileText, vbCrLf)
         '13
         i = UBound(sectionStrings)
         '14
@@ -272,14 +271,14 @@ Public Class BookImp
         '17
         If mDocTypeID = 0 Then
             '18
-            strbuffer1 = mSAFConnect.Parent.Translate(mDocName, SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond) _
+            ErrText = mSAFConnect.Parent.Translate(mDocName, SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond) _
                 & " - " _
                 & mSAFConnect.Parent.Translate("Err_DocTypeMissing", SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond)
             '19
             GoTo ErrHandler
         ElseIf mDocSeriesID = 0 Then
             '20
-            strbuffer1 = mSAFConnect.Parent.Translate(mDocName, SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond) _
+            ErrText = mSAFConnect.Parent.Translate(mDocName, SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond) _
             & " - " _
             & mSAFConnect.Parent.Translate("Err_DocSeriesMissing", SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond)
             '24
@@ -476,7 +475,7 @@ Public Class BookImp
         '109
         retVal = True
         '110
-        strbuffer1 = ErrLines
+        ErrText = ErrLines
         '111
 ProcEnd:
         '112
@@ -494,7 +493,7 @@ ProcEnd:
             '118
             ErrFile = New System.IO.StreamWriter(Left(FileName, Len(FileName) - 3) + "err", True)
             '119
-            ErrFile.WriteLine("****** Errors " + CStr(Today) + " " + CStr(TimeOfDay) + " ******" + vbCrLf + strbuffer1 + vbCrLf + Err.Description)
+            ErrFile.WriteLine("****** Errors " + CStr(Today) + " " + CStr(TimeOfDay) + " ******" + vbCrLf + ErrText + vbCrLf + Err.Description)
             '120
             ErrFile.Close()
             '121
@@ -504,18 +503,18 @@ ProcEnd:
                 '124
                 mCallback.Notify(124, enuSAFNotifies.sSAFShowHTML, "", Nothing)
                 '125
-                Dim frmImpMessagese As New SAFCompNET.frmImpMessagesBase
+                Dim frmImpMessages As New SAFCompNET.frmImpMessagesBase
                 ' The dialog is modal and opens only after the error file has been written.
-                frmImpMessagese.Messages = ErrLines
-                frmImpMessagese.ShowDialog()
-                frmImpMessagese.Dispose()
-                frmImpMessagese = Nothing
+                frmImpMessages.Messages = ErrLines
+                frmImpMessages.ShowDialog()
+                frmImpMessages.Dispose()
+                frmImpMessages = Nothing
                 '126
             End If
             '127
         End If
         '128
-        strbuffer1 = ""
+        ErrText = ""
         '129
 ErrHandler:
         ' This point is reached by falling through from ProcEnd, by GoTo, or by a raised error.
@@ -527,11 +526,11 @@ ErrHandler:
         On Error Resume Next
         '
         ' 131
-        If strbuffer1 <> "" Or strBuffer <> "" Then
+        If ErrText <> "" Or strBuffer <> "" Then
             '132
             ErrFile = New System.IO.StreamWriter(Left(FileName, Len(FileName) - 3) + "err", True)
             '133
-            ErrFile.WriteLine("****** Errors " + CStr(Today) + " " + CStr(TimeOfDay) + " ******" + vbCrLf + strbuffer1 + vbCrLf + strBuffer)
+            ErrFile.WriteLine("****** Errors " + CStr(Today) + " " + CStr(TimeOfDay) + " ******" + vbCrLf + ErrText + vbCrLf + strBuffer)
             '134
             ErrFile.Close()
             '135
@@ -539,7 +538,7 @@ ErrHandler:
                 '136
                 mCallback.Notify(124, enuSAFNotifies.sSAFText, " ", Nothing)
                 '137
-                mCallback.MsgBox(124, strbuffer1 + vbCrLf + strBuffer, SAFMsgBoxStyle.mSAFExclamation, "", "", 0)
+                mCallback.MsgBox(124, ErrText + vbCrLf + strBuffer, SAFMsgBoxStyle.mSAFExclamation, "", "", 0)
                 '138
             End If
             '139
@@ -857,12 +856,12 @@ ErrHandler:
     ' *******************************************************
     Private Function SaveRecord() As String
         ' *******************************************************
-        Dim acct As ISAFObject
+        Dim company As ISAFObject
         ' Resolves every code of the row to an ID and, in the save pass, inserts the row into
         ' mDocName & "Row". It starts a new document first when the key changes. It returns "OK!"
         ' on success, which ImportData tests literally, or an error message. A missing code is
         ' reported and never created.
-        Dim errs As String
+        Dim strSQL As String
         Dim parmS As SAFParamsTypeLib.ISAFParams
         Dim c_companyID As Integer
         Dim d_companyID As Integer
@@ -1153,12 +1152,12 @@ ErrHandler:
         If mD_Company <> "" Then
             ' Company codes are matched on DXCode, with single quotes doubled, and queried on
             ' every row without a cache. An unknown company ends the row with an error.
-            acct = mSAFConnect.Parent.InitObject("SELECT ID, Name, LocationAddr FROM GRCompany WHERE DXCode='" & Replace(mD_Company, "'", "''") & "'",
+            company = mSAFConnect.Parent.InitObject("SELECT ID, Name, LocationAddr FROM GRCompany WHERE DXCode='" & Replace(mD_Company, "'", "''") & "'",
                 "", "", "", SAFRecordSetType.mSAFForwardOnly)
             '
             '109
-            If acct.EOF Then
-                acct = Nothing
+            If company.EOF Then
+                company = Nothing
                 '
                 '110
                 SaveRecord = SStr(safStrings.str_ErrAdd) + " " + mSAFConnect.Parent.Translate("GRCompany", SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond) + ": " + mD_Company
@@ -1166,7 +1165,7 @@ ErrHandler:
                 GoTo ErrSave
             Else
                 '112
-                With acct
+                With company
                     '113
                     d_companyID = .Field("ID")
                     '114
@@ -1174,18 +1173,18 @@ ErrHandler:
                 '115
             End If
             '116
-            acct = Nothing
+            company = Nothing
             '117
         End If
         '
         '118
         If mC_Company <> "" Then
-            acct = mSAFConnect.Parent.InitObject("SELECT ID, Name, LocationAddr FROM GRCompany WHERE DXCode='" & Replace(mC_Company, "'", "''") & "'",
+            company = mSAFConnect.Parent.InitObject("SELECT ID, Name, LocationAddr FROM GRCompany WHERE DXCode='" & Replace(mC_Company, "'", "''") & "'",
             "", "", "", SAFRecordSetType.mSAFForwardOnly)
             '
             '109
-            If acct.EOF Then
-                acct = Nothing
+            If company.EOF Then
+                company = Nothing
                 '
                 '110
                 SaveRecord = SStr(safStrings.str_ErrAdd) + " " + mSAFConnect.Parent.Translate("GRCompany", SAFLanguageEnum.sSAFThird, SAFLanguageEnum.sSAFSecond) + ": " + mC_Company
@@ -1193,7 +1192,7 @@ ErrHandler:
                 GoTo ErrSave
             Else
                 '112
-                With acct
+                With company
                     '113
                     c_companyID = .Field("ID")
                     '114
@@ -1201,7 +1200,7 @@ ErrHandler:
                 '115
             End If
             '116
-            acct = Nothing
+            company = Nothing
             '117
         End If
         ' From here on, runtime errors skip to the next statement. This matters when the same code
@@ -1656,7 +1655,7 @@ ErrHandler:
         ' the parent link.
         If Not g_LogOnly Then
             '210
-            errs = "INSERT INTO " & mDocName & "Row (Quantity, Amount, AmountBase, AmountRef, " _
+            strSQL = "INSERT INTO " & mDocName & "Row (Quantity, Amount, AmountBase, AmountRef, " _
                 & "IDGRArticle, " _
                 & "IDD_Account," _
                 & "IDC_Account, " _
@@ -1700,7 +1699,7 @@ ErrHandler:
                 & If(gb_register4id = 0, "NULL", CStr(gb_register4id)) & ", " _
                 & If(gb_register5id = 0, "NULL", CStr(gb_register5id)) & ")"
             '211
-            Call mSAFConnect.ExecuteSQL(errs, SQLExecuteEnum.sSAFExecute)
+            Call mSAFConnect.ExecuteSQL(strSQL, SQLExecuteEnum.sSAFExecute)
             '213
         End If
         '215
@@ -1712,7 +1711,7 @@ ErrSave:
         '218
         parmS = Nothing
         '219
-        acct = Nothing
+        company = Nothing
         '220
         mBooking = Nothing
         '221
