@@ -917,7 +917,7 @@ ErrHandler:
                 '22
                 mBooking = mSAFConnect.Parent.InitObject(mDocName, "", "0=1", "", SAFRecordSetType.mSAFDynamic)
                 '23
-                mLastDocStr = mDocDate & CStr(mDealDate) & mSourceDocNo & mCurrency & mDescription
+                mLastDocStr = mDocDate & mDealDate & mSourceDocNo & mCurrency & mDescription
                 '24
                 With mBooking
                     '25
